@@ -1,6 +1,6 @@
 Imports JK_Bibliotekax_4
 
-Module Module1
+Public Module Module1
 
     Private czy_blad As Boolean = False
 
@@ -49,6 +49,10 @@ Module Module1
     Public JK_Kontrahenci As New _Kontrahenci
     Public JK_Rejestry As New _RejestryVAT
 
+    ''' <summary>
+    ''' The list and the index hold separate copies of each structure. Value fields such as the sums
+    ''' differ per copy, while lists like PozycjeVAT are shared.
+    ''' </summary>
     Public Structure _RejestryVAT
         Dim RejestryVAT As List(Of _RejestrVAT)
         ''' <summary>
@@ -97,6 +101,10 @@ Module Module1
             End Try
         End Sub
     End Structure
+    ''' <summary>
+    ''' SumaNettoSYS and SumaVATSYS are plain fields set by the caller. SumaNetto_Poz and
+    ''' SumaVAT_Poz are kept only by DodajPozycjeVAT.
+    ''' </summary>
     Public Structure _RejestrVAT
         Dim NrKSeF As String
         Dim Czy_Sprzedaz As Boolean
@@ -194,6 +202,10 @@ Module Module1
         ''' </summary>
         Dim SumaNetto_Poz As Double
         Dim SumaVAT_Poz As Double
+        ''' <summary>
+        ''' Skips values that are blank or "0". Wartosc_GTU must not be Nothing, because Trim would
+        ''' throw and there is no Catch here. Codes are not checked for duplicates.
+        ''' </summary>
         Public Sub Dodaj_Atrybuty_GTU(Kod_GTU As String, Optional Wartosc_GTU As String = "")
             ' An empty, blank or "0" value adds nothing.
             If Not Wartosc_GTU.Trim = "" And Not Wartosc_GTU.Trim = "0" Then
@@ -211,6 +223,10 @@ Module Module1
             End If
 
         End Sub
+        ''' <summary>
+        ''' The running totals use NETTO and VAT. Positions added straight to PozycjeVAT are not
+        ''' counted.
+        ''' </summary>
         Public Sub DodajPozycjeVAT(PozycjaVAT As _PozycjaVAT)
             If IsNothing(Me.PozycjeVAT) Then Me.PozycjeVAT = New List(Of _PozycjaVAT)
             Me.PozycjeVAT.Add(PozycjaVAT)
@@ -290,6 +306,10 @@ Module Module1
     Public Structure _GTU
         Dim kod As Enum_Kod
         Dim wartosc As String
+        ''' <summary>
+        ''' _Empty is 0 and is the default of a new _GTU. The order fixes the numeric values, so
+        ''' inserting a member shifts every later one.
+        ''' </summary>
         Public Enum Enum_Kod
             ''' <summary>
             ''' The first member, so it is also the default value of kod.
@@ -369,6 +389,11 @@ Module Module1
         ''' </summary>
         Dim Kontrahenci_Index_NIP As Dictionary(Of String, _KONTRAHENT)
         Dim Kontrahenci_Index_Akronim As Dictionary(Of String, _KONTRAHENT)
+        ''' <summary>
+        ''' Always appends to the list, then indexes by the first address's NIP and by AKRONIM.
+        ''' ADRESY must hold at least one address. A NIP or AKRONIM already in an index makes Add
+        ''' throw, with the contractor already in the list.
+        ''' </summary>
         Public Sub DodajKontrahenta(Kontrahent As _KONTRAHENT)
             If IsNothing(Me.Kontrahenci) Then
                 Me.Kontrahenci = New List(Of _KONTRAHENT)
@@ -409,6 +434,10 @@ Module Module1
                 Call Module_JK_Funkcje.oo()
             End Try
         End Sub
+        ''' <summary>
+        ''' Exact, case-sensitive match on the stored key. Blank, unknown or Nothing input gives an
+        ''' empty contractor whose ADRESY is Nothing.
+        ''' </summary>
         Public Function OddajKontrahenta_AKRONIM(Akronim As String) As _KONTRAHENT
             Try
 
@@ -454,6 +483,10 @@ Module Module1
         End Function
     End Structure
 
+    ''' <summary>
+    ''' DodajKontrahenta indexes by ADRESY(0).NIP, so the NIP of the first address added is the one
+    ''' used.
+    ''' </summary>
     Public Structure _KONTRAHENT
         Dim AKRONIM As String
         Dim EKSPORT As String

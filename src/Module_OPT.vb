@@ -8,7 +8,7 @@ Imports JK_Bibliotekax_4.Module_Sesja
 Imports JK_RALMEBEX2OPT.Module1
 
 
-Module Module_OPT
+Public Module Module_OPT
     Public JK_OPT_Application As CDNBase.Application = New CDNBase.ApplicationClass
 
     Public JK_OPT_Sesja As Object
