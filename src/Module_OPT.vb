@@ -36,7 +36,7 @@ Public Module Module_OPT
         ' Fields are set only on the cached object; this function never saves it.
         pom_kontrahent_nowy.NipE = pom_knt.ADRESY(0).NIP
         pom_kontrahent_nowy.KrajISO = pom_knt.KRAJ_ISO
-        pom_kontrahent_nowy.Finalny = IIf(pom_knt.FINALNY.ToString.Trim.ToUpper = "TAK", 1, 0)
+        pom_kontrahent_nowy.Finalny = IIf((pom_knt.FINALNY & "").Trim.ToUpper = "TAK", 1, 0)
         pom_kontrahent_nowy.Nazwa1 = pom_knt.ADRESY(0).NAZWA1
         pom_kontrahent_nowy.Nazwa2 = pom_knt.ADRESY(0).NAZWA2
         pom_kontrahent_nowy.Nazwa3 = pom_knt.ADRESY(0).NAZWA3
@@ -87,7 +87,7 @@ Public Module Module_OPT
                     pom_kontrahent.Akronim = pom_knt.AKRONIM
                     pom_kontrahent.NipE = pom_NipE
                     pom_kontrahent.KrajISO = pom_knt.KRAJ_ISO
-                    pom_kontrahent.Finalny = IIf(pom_knt.FINALNY.ToString.Trim.ToUpper = "TAK", 1, 0)
+                    pom_kontrahent.Finalny = IIf((pom_knt.FINALNY & "").Trim.ToUpper = "TAK", 1, 0)
                     pom_kontrahent.Nazwa1 = pom_knt.ADRESY(0).NAZWA1
                     pom_kontrahent.Nazwa2 = pom_knt.ADRESY(0).NAZWA2
                     pom_kontrahent.Nazwa3 = pom_knt.ADRESY(0).NAZWA3
