@@ -54,9 +54,10 @@ Public Module Module_Form_Status
             Case "#S" : Kolor = Color.Gray
         End Select
         If Kolor <> Color.Black Then Opis = Opis.Substring(2)
-        Opisy.SelectionStart = Opisy.TextLength
-        Opisy.SelectionColor = Kolor
+        Dim Poczatek = Opisy.TextLength
         Opisy.AppendText(Opis.Replace("|", vbLf) & vbLf)
+        Opisy.Select(Poczatek, Opisy.TextLength - Poczatek)
+        Opisy.SelectionColor = Kolor
         Okno.Show()
         Okno.Refresh()
     End Sub
