@@ -66,7 +66,7 @@ Public Module Module_OPT
         pom_NipE = pom_NipE.ToString.Replace(" ", "").Replace("-", "").Trim()
 
         ' An acronym alone is enough to try creating the contractor, even with an empty NIP.
-        If pom_NipE <> "" Or pom_knt.AKRONIM.Trim <> "" Then
+        If pom_NipE <> "" Or (pom_knt.AKRONIM & "").Trim <> "" Then
 
             Try
                 Dim mySession = JK_OPT_Login.CreateSession()
