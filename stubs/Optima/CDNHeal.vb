@@ -43,12 +43,19 @@ Namespace CDNHeal
         End Function
     End Class
 
-    Public Class Kontrahenci
+    ''' <summary>
+    ''' The company's objects of one kind, found by a filter such as Knt_Kod='K001'.
+    ''' </summary>
+    Public Class Kolekcja(Of T As New)
         Friend Sesja As CDNBase.Session
 
-        Public Function Item(Filtr As String) As Kontrahent
-            Return CDNBase.Firma.ZXml(CDNBase.Firma.Znajdz(Sesja.Plik, "Kontrahent", Filtr), New Kontrahent)
+        Public Function Item(Filtr As String) As T
+            Return CDNBase.Firma.ZXml(CDNBase.Firma.Znajdz(Sesja.Plik, GetType(T).Name, Filtr), New T)
         End Function
+    End Class
+
+    Public Class Kontrahenci
+        Inherits Kolekcja(Of Kontrahent)
 
         Public Function AddNew() As Kontrahent
             Dim Nowy As New Kontrahent
@@ -62,11 +69,7 @@ Namespace CDNHeal
     End Class
 
     Public Class FormyPlatnosci
-        Friend Sesja As CDNBase.Session
-
-        Public Function Item(Filtr As String) As FormaPlatnosci
-            Return CDNBase.Firma.ZXml(CDNBase.Firma.Znajdz(Sesja.Plik, "FormaPlatnosci", Filtr), New FormaPlatnosci)
-        End Function
+        Inherits Kolekcja(Of FormaPlatnosci)
     End Class
 
 End Namespace
