@@ -349,7 +349,7 @@ Public Class Form1
                                                         ' name is kept whole.
                                                         _ADRES.NAZWA1 = Mid(_WEZEL_KONTRAHENT1.InnerText.Trim & "", 1, 50)
                                                     Case "NAZWA_PELNA_2".ToUpper
-                                                        _ADRES.NAZWA2 = Mid(_WEZEL_KONTRAHENT1.InnerText.Trim & "", 51, 100)
+                                                        _ADRES.NAZWA2 = Mid(_WEZEL_KONTRAHENT1.InnerText.Trim & "", 1, 100)
                                                     Case "NIP".ToUpper
                                                         ' Spaces and dashes are removed so that NIP values
                                                         ' match across formats: "123-456-78-90" and "123 456
@@ -405,7 +405,7 @@ Public Class Form1
                                                                         Case "NAZWA1".ToUpper
                                                                             _ADRES.NAZWA1 = Mid(_WEZEL_ADRES.InnerText.Trim & "", 1, 50)
                                                                         Case "NAZWA2".ToUpper
-                                                                            _ADRES.NAZWA2 = Mid(_WEZEL_ADRES.InnerText.Trim & "", 51, 100)
+                                                                            _ADRES.NAZWA2 = Mid(_WEZEL_ADRES.InnerText.Trim & "", 1, 100)
                                                                         Case "NIP".ToUpper
                                                                             _ADRES.NIP = (_WEZEL_ADRES.InnerText.Trim & "").ToString.Trim.Replace("-", "").Replace(" ", "")
                                                                         Case "DODATKOWE".ToUpper

@@ -49,12 +49,16 @@ Public Class WczytywanieTest
 
     <Test>
     Public Sub Kontrahenci_NIP_bez_kresek_i_spacji_nazwa_do_50_znakow_detalista_Tak()
-        Wczytaj(Probka())
+        Dim Dok = Probka()
+        Dok...<KONTRAHENT>(1).Add(<NAZWA_PELNA_2>Sklep Pod Lipą</NAZWA_PELNA_2>)
+        Dok...<ADRES>.Single.Add(<NAZWA2>Oddział Kraków</NAZWA2>)
+        Wczytaj(Dok)
         Dim K = Module1.JK_Kontrahenci.Kontrahenci
 
         Assert.That(K.Select(Function(E) E.ADRESY(0).NIP), [Is].EqualTo({"5260250274", "1234563218", "1234567890", Nothing}))
         Assert.That(K(0).ADRESY(0).NAZWA1, [Is].EqualTo(Left("Przedsiębiorstwo Handlowo-Usługowe Alfa Spółka Jawna z Krakowa", 50)))
         Assert.That(K.Select(Function(E) E.FINALNY), [Is].EqualTo({"Nie", "Tak", Nothing, Nothing}))
+        Assert.That({K(0).ADRESY(0).NAZWA2, K(1).ADRESY(0).NAZWA2}, [Is].EqualTo({"Oddział Kraków", "Sklep Pod Lipą"}))
     End Sub
 
     <Test>
