@@ -384,9 +384,6 @@ Public Class Form1
                                                             If _WEZEL_KONTRAHENT_ADRES.Name.ToUpper = "ADRES".ToUpper Then
                                                                 'nazwa-adres
                                                                 For Each _WEZEL_ADRES As XmlElement In _WEZEL_KONTRAHENT_ADRES
-                                                                    Dim _RI = _WEZEL_ADRES.InnerText
-                                                                    Dim _ID = _WEZEL_ADRES.Name
-
                                                                     Select Case _WEZEL_ADRES.Name.ToUpper
                                                                         Case "KOD_POCZTOWY".ToUpper
                                                                             _ADRES.KOD_POCZTOWY = _WEZEL_ADRES.InnerText.Trim & ""
@@ -419,9 +416,6 @@ Public Class Form1
                                                             End If
                                                         Next
                                                     Case Else
-                                                        Dim _RI = _WEZEL_KONTRAHENT1.InnerText
-                                                        Dim _ID = _WEZEL_KONTRAHENT1.Name
-
                                                         oo()
                                                 End Select
 
@@ -560,7 +554,6 @@ Public Class Form1
                                                                 If _WEZEL_POZYCJE.Name.ToUpper = "POZYCJA".ToUpper Then
                                                                     Dim _PV As New _PozycjaVAT
                                                                     For Each _WEZEL_POZYCJA As XmlElement In _WEZEL_POZYCJE
-                                                                        Dim _RI = _WEZEL_POZYCJA.InnerText.Trim
                                                                         ' A failing field is swallowed; it keeps its default
                                                                         ' and the position is still added.
                                                                         Try
@@ -658,7 +651,6 @@ Public Class Form1
                                     Application.DoEvents()
 
                                     For Each _WEZEL_REJESTR As XmlElement In _WEZEL
-                                        Dim _Z = _WEZEL_REJESTR.Name.ToUpper
                                         ' Both element names are accepted as a sales register; any
                                         ' other name inside the section is passed over.
                                         If _WEZEL_REJESTR.Name.ToUpper = "REJESTR".ToUpper Or _WEZEL_REJESTR.Name.ToUpper = "REJESTR_SPRZEDAZY_VAT" Then
@@ -667,8 +659,6 @@ Public Class Form1
                                             _RV.Czy_Sprzedaz = True
 
                                             For Each _WEZEL_REJESTR1 As XmlElement In _WEZEL_REJESTR
-                                                Dim _RI = _WEZEL_REJESTR1.InnerText.Trim & ""
-                                                Dim _ID = _WEZEL_REJESTR1.Name
                                                 oo()
                                                 Select Case _WEZEL_REJESTR1.Name.ToUpper
                                                     Case "SYMBOL_REJESTRU".ToUpper, "REJESTR".ToUpper
@@ -764,8 +754,6 @@ Public Class Form1
                                                             If _WEZEL_POZYCJE.Name.ToUpper = "POZYCJA".ToUpper Then
                                                                 Dim _PV As New _PozycjaVAT
                                                                 For Each _WEZEL_POZYCJA As XmlElement In _WEZEL_POZYCJE
-                                                                    Dim _RI2 = _WEZEL_POZYCJA.InnerText.Trim
-                                                                    Dim _ID2 = _WEZEL_POZYCJA.Name
                                                                     ' As in receipts, one failing field is swallowed and
                                                                     ' the position is still added.
                                                                     Try
@@ -825,9 +813,6 @@ Public Class Form1
                                                             End If
                                                         Next
                                                     Case Else
-                                                        Dim _RI1 = _WEZEL_REJESTR1.InnerText.Trim
-                                                        Dim _ID1 = _WEZEL_REJESTR1.Name
-
                                                         oo()
                                                 End Select
                                                 _Licznik += 1
@@ -994,8 +979,6 @@ Public Class Form1
                                                                         Case "CZY_VAT_ODWROCONY".ToUpper
                                                                             _PV.CZY_VAT_ODWROCONY = (_WEZEL_POZYCJA.InnerText.Trim & "").Replace(".", ",")
                                                                         Case Else
-                                                                            Dim _ID = _WEZEL_POZYCJA.Name.ToUpper
-                                                                            Dim _RI = _WEZEL_POZYCJA.InnerText
                                                                             oo()
                                                                     End Select
 
@@ -1017,9 +1000,6 @@ Public Class Form1
                                                             End If
                                                         Next
                                                     Case Else
-                                                        Dim _ID = _WEZEL_REJESTR1.Name.ToUpper
-                                                        Dim _RI = _WEZEL_REJESTR1.InnerText
-
                                                         oo()
                                                 End Select
                                                 _Licznik += 1
@@ -1036,8 +1016,6 @@ Public Class Form1
                                                 oo()
                                             End If
                                         Else
-                                            Dim _ID = _WEZEL_REJESTR.Name.ToUpper
-                                            Dim _RI = _WEZEL_REJESTR.InnerText
                                             oo()
                                         End If
 
@@ -1050,7 +1028,6 @@ Public Class Form1
                                         End If
                                     Next
                                 Case Else
-                                    Dim _ID = _WEZEL.Name.ToUpper
                                     oo()
                             End Select
                             _Licznik += 1
