@@ -354,7 +354,7 @@ Public Class Form1
                                                         ' Spaces and dashes are removed so that NIP values
                                                         ' match across formats: "123-456-78-90" and "123 456
                                                         ' 78 90" both become "1234567890".
-                                                        _ADRES.NIP = (_WEZEL_KONTRAHENT1.InnerText.Trim & "").ToString.Trim.Replace("-", "").Replace(" ", "")
+                                                        _ADRES.NIP = (_WEZEL_KONTRAHENT1.InnerText.Trim & "").Trim.Replace("-", "").Replace(" ", "")
 
                                                         If _ADRES.NIP = "0000000000" Then
                                                             oo()
@@ -404,7 +404,7 @@ Public Class Form1
                                                                         Case "NAZWA2".ToUpper
                                                                             _ADRES.NAZWA2 = Mid(_WEZEL_ADRES.InnerText.Trim & "", 1, 100)
                                                                         Case "NIP".ToUpper
-                                                                            _ADRES.NIP = (_WEZEL_ADRES.InnerText.Trim & "").ToString.Trim.Replace("-", "").Replace(" ", "")
+                                                                            _ADRES.NIP = (_WEZEL_ADRES.InnerText.Trim & "").Trim.Replace("-", "").Replace(" ", "")
                                                                         Case "DODATKOWE".ToUpper
                                                                             _ADRES.DODATKOWE = _WEZEL_ADRES.InnerText.Trim & ""
                                                                         Case "REGON".ToUpper
@@ -510,7 +510,7 @@ Public Class Form1
                                                             ' spaces and dashes, and PODMIOT_NIP as written.
                                                             ' Example: "123-456-78-90" gives NIP "1234567890"
                                                             ' and PODMIOT_NIP "123-456-78-90".
-                                                            _RV.NIP = (_WEZEL_REJESTR1.InnerText.Trim & "").ToString.Replace(" ", "").Replace("-", "").Trim
+                                                            _RV.NIP = (_WEZEL_REJESTR1.InnerText.Trim & "").Replace(" ", "").Replace("-", "").Trim
                                                             _RV.PODMIOT_NIP = _WEZEL_REJESTR1.InnerText.Trim & ""
                                                         Case "PESEL".ToUpper
                                                             _RV.PESEL = _WEZEL_REJESTR1.InnerText.Trim & ""
@@ -672,7 +672,7 @@ Public Class Form1
                                                     ' NIP loses spaces and dashes; PODMIOT_NIP comes
                                                     ' from its own element and is kept as written.
                                                     Case "NIP".ToUpper
-                                                        _RV.NIP = (_WEZEL_REJESTR1.InnerText.Trim & "").ToString.Replace(" ", "").Replace("-", "").Trim
+                                                        _RV.NIP = (_WEZEL_REJESTR1.InnerText.Trim & "").Replace(" ", "").Replace("-", "").Trim
                                                     Case "PODMIOT_NIP".ToUpper
                                                         _RV.PODMIOT_NIP = _WEZEL_REJESTR1.InnerText.Trim & ""
                                                     Case "PESEL".ToUpper
@@ -900,7 +900,7 @@ Public Class Form1
 
 
                                                     Case "NIP".ToUpper
-                                                        _RV.NIP = (_WEZEL_REJESTR1.InnerText.Trim & "").ToString.Replace(" ", "").Replace("-", "").Trim
+                                                        _RV.NIP = (_WEZEL_REJESTR1.InnerText.Trim & "").Replace(" ", "").Replace("-", "").Trim
                                                     Case "PODMIOT_NIP".ToUpper
                                                         _RV.PODMIOT_NIP = _WEZEL_REJESTR1.InnerText.Trim & ""
                                                     Case "PESEL".ToUpper

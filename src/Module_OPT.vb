@@ -63,7 +63,7 @@ Public Module Module_OPT
         ' A null NIP becomes an empty string; spaces and dashes are then removed, e.g. "123-456 78
         ' 90" becomes "1234567890".
         pom_NipE = If(pom_knt.ADRESY(0).NIP, "")
-        pom_NipE = pom_NipE.ToString.Replace(" ", "").Replace("-", "").Trim()
+        pom_NipE = pom_NipE.Replace(" ", "").Replace("-", "").Trim()
 
         ' An acronym alone is enough to try creating the contractor, even with an empty NIP.
         If pom_NipE <> "" Or (pom_knt.AKRONIM & "").Trim <> "" Then

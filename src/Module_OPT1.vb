@@ -30,10 +30,10 @@ Module Module_OPT1
                     ' is compared without spaces or hyphens, so "123-456 78 90" is searched as
                     ' "1234567890". Quotes are doubled because the value goes into a filter
                     ' string.
-                    Kontrahent = JK_OPT_Sesja.CreateObject("CDN.Kontrahenci").Item("Knt_Nip='" & kontr.ADRESY(0).NIP.ToString.Replace(" ", "").Replace("-", "").Trim.Replace("'", "''") & "'") '  wg kodu
+                    Kontrahent = JK_OPT_Sesja.CreateObject("CDN.Kontrahenci").Item("Knt_Nip='" & kontr.ADRESY(0).NIP.Replace(" ", "").Replace("-", "").Trim.Replace("'", "''") & "'") '  wg kodu
 
                 Else
-                    Kontrahent = JK_OPT_Sesja.CreateObject("CDN.Kontrahenci").Item("Knt_Kod='" & kontr.AKRONIM.ToString.Trim.Replace("'", "''") & "'") '  wg kodu
+                    Kontrahent = JK_OPT_Sesja.CreateObject("CDN.Kontrahenci").Item("Knt_Kod='" & kontr.AKRONIM.Trim.Replace("'", "''") & "'") '  wg kodu
 
                 End If
                 oo()
@@ -100,7 +100,7 @@ Module Module_OPT1
                             ' The all-zeros PODMIOT is always looked up by code, even when a NIP
                             ' is present.
                             If string.Concat(rejestr_vat.NIP, "").ToString.Trim <> "" And rejestr_vat.PODMIOT <> "000000000000" Then
-                                Kontrahent = JK_OPT_Sesja.CreateObject("CDN.Kontrahenci").Item("Knt_Nip='" & rejestr_vat.NIP.ToString.Replace(" ", "").Replace("-", "").Trim.Replace("'", "''") & "'") '  wg kodu                            
+                                Kontrahent = JK_OPT_Sesja.CreateObject("CDN.Kontrahenci").Item("Knt_Nip='" & rejestr_vat.NIP.Replace(" ", "").Replace("-", "").Trim.Replace("'", "''") & "'") '  wg kodu                            
                             Else
                                 Kontrahent = JK_OPT_Sesja.CreateObject("CDN.Kontrahenci").Item("Knt_Kod='" & Replace(rejestr_vat.PODMIOT, "'", "''") & "'") '  wg kodu
 
@@ -183,7 +183,7 @@ Module Module_OPT1
                                 ' A TYP_DOKUMENTU attribute adds its value as the JPK code. Any
                                 ' other attribute adds its enum name.
                                 If atr_gtu.kod = _GTU.Enum_Kod.TYP_DOKUMENTU Then
-                                    rVAT.DodajKodJPKV7Bezwarunkowo(atr_gtu.wartosc.ToString)
+                                    rVAT.DodajKodJPKV7Bezwarunkowo(atr_gtu.wartosc)
                                 Else
                                     rVAT.DodajKodJPKV7Bezwarunkowo(atr_gtu.kod.ToString)
                                 End If
