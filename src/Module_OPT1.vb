@@ -66,8 +66,8 @@ Module Module_OPT1
                 ' the caller's value does not change.
                 licznik += 1
                 ' With receipts off, an entry needs a non-blank NIP or a non-empty PESEL.
-                ' String.Concat turns Nothing into "", and PESEL is not trimmed here.
-                If Importuj_Paragony Or (Not Importuj_Paragony And (string.Concat(rejestr_vat.NIP, "").Trim <> "" Or string.Concat(rejestr_vat.PESEL, "") <> "")) Then
+                ' Appending "" turns Nothing into "", and PESEL is not trimmed here.
+                If Importuj_Paragony Or (Not Importuj_Paragony And ((rejestr_vat.NIP & "").Trim <> "" Or (rejestr_vat.PESEL & "") <> "")) Then
                     ' In demo mode the loop ends once licznik exceeds 2, so no later entry is
                     ' processed.
                     If _Czy_Wersja_Demo And licznik > 2 Then
@@ -79,9 +79,9 @@ Module Module_OPT1
 
                         Form1.TSL_Status.TextAlign = ContentAlignment.MiddleLeft
                         Form1.TSL_Status.Font = New Font(Form1.TSL_Status.Font.SystemFontName, 8, FontStyle.Regular)
-                        Form_Status_Dodaj_Opis("(" & licznik & " z " & liczba & " ) Generuję zapisy VAT dla kontrahenta: " & rejestr_vat.PODMIOT & IIf(string.Concat(rejestr_vat.PESEL, "").Trim <> "", " (PESEL:" & rejestr_vat.PESEL & ") ", "") & " data: " & rejestr_vat.DATA_WYSTAWIENIA, False, "", False, False)
+                        Form_Status_Dodaj_Opis("(" & licznik & " z " & liczba & " ) Generuję zapisy VAT dla kontrahenta: " & rejestr_vat.PODMIOT & IIf((rejestr_vat.PESEL & "").Trim <> "", " (PESEL:" & rejestr_vat.PESEL & ") ", "") & " data: " & rejestr_vat.DATA_WYSTAWIENIA, False, "", False, False)
 
-                        Form1.TSL_Status.Text = "(" & licznik & " z " & liczba & " ) Generuję zapisy VAT dla kontrahenta: " & rejestr_vat.PODMIOT & IIf(string.Concat(rejestr_vat.PESEL, "").Trim <> "", " (PESEL:" & rejestr_vat.PESEL & ") ", "")
+                        Form1.TSL_Status.Text = "(" & licznik & " z " & liczba & " ) Generuję zapisy VAT dla kontrahenta: " & rejestr_vat.PODMIOT & IIf((rejestr_vat.PESEL & "").Trim <> "", " (PESEL:" & rejestr_vat.PESEL & ") ", "")
                         ' DoEvents lets the status label repaint during this long, single-threaded
                         ' loop.
                         My.Application.DoEvents()
@@ -99,7 +99,7 @@ Module Module_OPT1
 
                             ' The all-zeros PODMIOT is always looked up by code, even when a NIP
                             ' is present.
-                            If string.Concat(rejestr_vat.NIP, "").ToString.Trim <> "" And rejestr_vat.PODMIOT <> "000000000000" Then
+                            If (rejestr_vat.NIP & "").Trim <> "" And rejestr_vat.PODMIOT <> "000000000000" Then
                                 Kontrahent = JK_OPT_Sesja.CreateObject("CDN.Kontrahenci").Item("Knt_Nip='" & rejestr_vat.NIP.Replace(" ", "").Replace("-", "").Trim.Replace("'", "''") & "'") '  wg kodu                            
                             Else
                                 Kontrahent = JK_OPT_Sesja.CreateObject("CDN.Kontrahenci").Item("Knt_Kod='" & Replace(rejestr_vat.PODMIOT, "'", "''") & "'") '  wg kodu
@@ -140,8 +140,8 @@ Module Module_OPT1
 
                         ' The country prefix is joined to the NIP, so "PL" and "1234567890" give
                         ' "PL1234567890". A missing prefix leaves the bare NIP.
-                        rVAT.NipE = string.Concat(rejestr_vat.NIP_KRAJ, "", rejestr_vat.NIP)
-                        rVAT.Pesel = string.Concat(rejestr_vat.PESEL, "")
+                        rVAT.NipE = rejestr_vat.NIP_KRAJ & rejestr_vat.NIP
+                        rVAT.Pesel = rejestr_vat.PESEL & ""
                         rVAT.Dokument = rejestr_vat.NUMER 
                         rVAT.JPK_FA = 1
 
@@ -162,17 +162,17 @@ Module Module_OPT1
                         rVAT.Termin = Format(rejestr_vat.TERMIN, "yyyy-MM-dd")
 
                         ' The correction flag is set only when KOREKTA holds non-blank text.
-                        rVAT.Korekta = IIf(string.Concat(rejestr_vat.KOREKTA, "").Trim <> "", 1, 0)
+                        rVAT.Korekta = IIf((rejestr_vat.KOREKTA & "").Trim <> "", 1, 0)
                         rVAT.KorektaDo = rejestr_vat.KOREKTA
                         rVAT.NrKSeF = rejestr_vat.NrKSeF
 
-                        If string.Concat("", rejestr_vat.NrKSeF).Trim <> "" Then
+                        If (rejestr_vat.NrKSeF & "").Trim <> "" Then
                             Try
                                 ' Ten characters starting at position 12 of the trimmed KSeF
                                 ' number (Mid is 1-based) become the acceptance date. If that
                                 ' assignment throws, the error is ignored and the date stays
                                 ' unset.
-                                rVAT.KSeFDataPrzyjecia = (Mid(string.Concat("", rejestr_vat.NrKSeF).Trim, 12, 10))
+                                rVAT.KSeFDataPrzyjecia = Mid((rejestr_vat.NrKSeF & "").Trim, 12, 10)
                             Catch ex As Exception
 
                             End Try
@@ -243,7 +243,7 @@ Module Module_OPT1
                                 ' A reverse-charge line ("T") gets a zero rate, no deduction and
                                 ' zero VAT. Any such line also sets Rodzaj = 5 for the whole
                                 ' document.
-                                If string.Concat(pvat.CZY_VAT_ODWROCONY, "").Trim.ToUpper = "T" Then
+                                If (pvat.CZY_VAT_ODWROCONY & "").Trim.ToUpper = "T" Then
                                     czy_wstawiona_pozycja = True
                                     rVAT.Rodzaj = 5
                                     Dim Pozycja As CDNRVAT.VATElement = rVAT.Elementy.AddNew
