@@ -31,8 +31,7 @@ Public Module Module_OPT
             JK_OPT_Nieokreslony = mySession.CreateObject("CDN.Kontrahenci").Item("Knt_Kod='!NIEOKREŚLONY!'")
         End If
 
-        Dim pom_kontrahent_nowy As Object = System.Type.GetType("CDNHeal.Kontrahent")
-        pom_kontrahent_nowy = JK_OPT_Nieokreslony
+        Dim pom_kontrahent_nowy As Object = JK_OPT_Nieokreslony
         ' Fields are set only on the cached object; this function never saves it.
         pom_kontrahent_nowy.NipE = pom_knt.ADRESY(0).NIP
         pom_kontrahent_nowy.KrajISO = pom_knt.KRAJ_ISO
@@ -57,7 +56,7 @@ Public Module Module_OPT
 
     Public Function JK_OPT_Dodaj_KNT(pom_knt As _KONTRAHENT)
 
-        Dim pom_kontrahent As Object = System.Type.GetType("CDNHeal.Kontrahent")
+        Dim pom_kontrahent As Object
 
         Dim pom_NipE As String
         ' A null NIP becomes an empty string; spaces and dashes are then removed, e.g. "123-456 78
@@ -76,9 +75,9 @@ Public Module Module_OPT
 
                 ' A result of 0 means the NIP was rejected, which sends the contractor to the
                 ' shared record.
-                Dim pom_pom = pom_kontrahent.NumerNIP.SprawdzNIP("", pom_NipE)
+                Dim pom_wynik_NIP = pom_kontrahent.NumerNIP.SprawdzNIP("", pom_NipE)
 
-                If pom_pom = 0 Then
+                If pom_wynik_NIP = 0 Then
                     Form_Status_Dodaj_Opis("#PBłędny NIP: " & pom_NipE & " !|Akronimem kontrahenta będzie: !NIEOKREŚLONY!", False, "", False, False)
                     ' Cleared so the status text no longer shows the rejected number.
                     pom_NipE = ""
