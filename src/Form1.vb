@@ -251,14 +251,14 @@ Public Class Form1
         ' Clears status entries from earlier runs so that the status list shows only this import.
         Form_Status_Kasuj_Poprzedne_Statusy()
 
-        Dim JK_Typy_KB_Typy As String = "KB;KP"
+        Dim JK_Typy_KB As String = "KB;KP"
 
         ' A new Optima API application object is created for each run and handed to the login.
-        Dim JK_CDN_OPT_Appliaction = New CDNBase.Application
+        Dim JK_CDN_OPT_Application = New CDNBase.Application
 
-        Dim _Login_OK As Boolean = JK_module_optima.JK_CDN_Logowanie_OPT(JK_Typy_KB_Typy,
+        Dim _Login_OK As Boolean = JK_Module_Optima.JK_CDN_Logowanie_OPT(JK_Typy_KB,
                                                                          Nothing,
-                                                                         JK_CDN_OPT_Appliaction,
+                                                                         JK_CDN_OPT_Application,
                                                                          JK_OPT_Login)
         ' On a failed login nothing is imported and the button stays disabled.
         If _Login_OK = True Then
@@ -266,8 +266,8 @@ Public Class Form1
             Call JK_RALMEBEX2OPT.Module_OPT1.Dodaj_Kontrahentow()
 
             ' Starts at 0 for every run.
-            Dim JK_JK_ID_DOK As Integer = 0
-            Call JK_RALMEBEX2OPT.Module_OPT1.Dodaj_Vat_Sprzedaz(JK_JK_ID_DOK)
+            Dim JK_ID_DOK As Integer = 0
+            Call JK_RALMEBEX2OPT.Module_OPT1.Dodaj_Vat_Sprzedaz(JK_ID_DOK)
 
             Call Wylogowanie(Nothing, False)
 
