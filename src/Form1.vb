@@ -94,10 +94,9 @@ Public Class Form1
         Button_Zapisz.Text = "Rozpocznij import"
         Button_Zapisz.Enabled = False
 
-        ' Code page 65001 is UTF-8. Without a byte-order mark the file is decoded as UTF-8
-        ' whatever its XML declaration says, because LoadXml later receives the already decoded
-        ' text.
-        Dim _encoding As Encoding = Encoding.GetEncoding(65001)
+        ' Without a byte-order mark the file is decoded as UTF-8 whatever its XML declaration
+        ' says, because LoadXml later receives the already decoded text.
+        Dim _encoding As Encoding = Encoding.UTF8
 
         ' Replaces the Excel filter and file name set in the designer.
         Dim _filter As String = "Plik XML|*.xml"
