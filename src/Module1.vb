@@ -262,7 +262,7 @@ Public Module Module1
             End Try
         End Function
         ''' <summary>
-        ''' Same result rules as OddajSume NettoSYS, summed over VAT_SYS.
+        ''' Same result rules as OddajSumeNetto_SYS, summed over VAT_SYS.
         ''' </summary>
         Function OddajSumeVAT_SYS()
             Dim Suma As Double

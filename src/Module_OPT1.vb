@@ -30,7 +30,7 @@ Module Module_OPT1
                     ' is compared without spaces or hyphens, so "123-456 78 90" is searched as
                     ' "1234567890". Quotes are doubled because the value goes into a filter
                     ' string.
-                    Kontrahent = JK_OPT_Sesja.CreateObject("CDN.Kontrahenci").Item("Knt_Nip='" & kontr.ADRESY(0).NIP.Replace(" ", "").Replace("-", "").Trim.Replace("'", "''") & "'") '  wg kodu
+                    Kontrahent = JK_OPT_Sesja.CreateObject("CDN.Kontrahenci").Item("Knt_Nip='" & kontr.ADRESY(0).NIP.Replace(" ", "").Replace("-", "").Trim.Replace("'", "''") & "'") '  wg NIP-u
 
                 Else
                     Kontrahent = JK_OPT_Sesja.CreateObject("CDN.Kontrahenci").Item("Knt_Kod='" & kontr.AKRONIM.Trim.Replace("'", "''") & "'") '  wg kodu
@@ -100,7 +100,7 @@ Module Module_OPT1
                             ' The all-zeros PODMIOT is always looked up by code, even when a NIP
                             ' is present.
                             If (rejestr_vat.NIP & "").Trim <> "" And rejestr_vat.PODMIOT <> "000000000000" Then
-                                Kontrahent = JK_OPT_Sesja.CreateObject("CDN.Kontrahenci").Item("Knt_Nip='" & rejestr_vat.NIP.Replace(" ", "").Replace("-", "").Trim.Replace("'", "''") & "'") '  wg kodu                            
+                                Kontrahent = JK_OPT_Sesja.CreateObject("CDN.Kontrahenci").Item("Knt_Nip='" & rejestr_vat.NIP.Replace(" ", "").Replace("-", "").Trim.Replace("'", "''") & "'") '  wg NIP-u
                             Else
                                 Kontrahent = JK_OPT_Sesja.CreateObject("CDN.Kontrahenci").Item("Knt_Kod='" & Replace(rejestr_vat.PODMIOT, "'", "''") & "'") '  wg kodu
 
